@@ -3,6 +3,7 @@
 Public MustInherit Class CkdbTestBase
     Implements IDisposable
 
+    Protected Const SEPARATORE As String = "--------------------------------------------------------------------"
     Protected ReadOnly oApp As New CLE__APP
     Protected ReadOnly ds As New DataSet
     Protected ReadOnly oEventi As New List(Of NTSEventArgs)

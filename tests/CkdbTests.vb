@@ -2,8 +2,6 @@
 Public Class CkdbTests
     Inherits CkdbTestBase
 
-    Private Const SEPARATORE As String = "--------------------------------------------------------------------"
-
     <Fact>
     Public Sub Init_CreaIlDalDeiControlliEGliPassaLApp()
         oCleCkdb = New CLE__CKDB

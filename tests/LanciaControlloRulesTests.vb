@@ -2,7 +2,6 @@
 Public Class LanciaControlloRulesTests
     Inherits CkdbTestBase
 
-    Private Const SEPARATORE As String = "--------------------------------------------------------------------"
     Private Const INTESTAZIONE As String = "Esecuzione controllo [09001]: Prova"
     Private Const SUCCESSO As String = "Esecuzione controllo [09001] terminata con successo."
 
