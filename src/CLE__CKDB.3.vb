@@ -170,16 +170,17 @@ Partial Public Class CLE__CKDB
                     Case "0"
                         If nNumRec = NTSCInt(strValoretest) Then
                             ' With zero rows there is no row to fill placeholders from, so msg is
-                            ' logged as written. nLastInsertLog stays 0, so the summary shows 0
-                            ' messages even though bErrore is set.
+                            ' logged as written. nLastInsertLog stays 0, and the summary counts
+                            ' this one message.
                             If nNumRec = 0 Then
                                 LogWrite(strMsg, False)
                                 bErrore = True
                             Else
                                 ' One message is logged per result row, capped by maxrighelog, and
                                 ' 0 means no cap. With 5 rows and maxrighelog 3, rows 1-3 are
-                                ' logged and the counter ends at 4 when the loop exits. With
-                                ' maxrighelog 0 all 5 are logged and it ends at 5.
+                                ' logged and the counter ends at 4 when the loop exits, and the
+                                ' summary counts 3. With maxrighelog 0 all 5 are logged and it
+                                ' ends at 5.
                                 Do While nLastInsertLog <= .Count - 1
                                     nLastInsertLog = nLastInsertLog + 1
                                     ' This is the same cap as the other rules, written as the exit
@@ -370,8 +371,8 @@ Partial Public Class CLE__CKDB
                                 Loop
                             End If
                         End If
-                    ' An unknown tipolog is treated as an error, so the summary reports the
-                    ' messages above with a count of 0.
+                    ' An unknown tipolog is treated as an error, and the summary counts its
+                    ' one message.
                     Case Else
                         LogWrite("Controllo [" & Format(nCheck, "00000") & "] tipo di controllo " & strTipoLog & " non gestito", False)
                         bErrore = True
@@ -379,11 +380,16 @@ Partial Public Class CLE__CKDB
             End With
 
 
-            ' The summary line reports nLastInsertLog as the message count. Its value depends on
-            ' how the loop ended, as described above.
+            ' The summary line reports the messages logged. nLastInsertLog stays 0 when the one
+            ' message was logged outside the loop, and is one past maxrighelog when the cap ended it.
             If Not bErrore Then
                 LogWrite("Esecuzione controllo [" & Format(nCheck, "00000") & "] terminata con successo.", False)
             Else
+                If nLastInsertLog = 0 Then
+                    nLastInsertLog = 1
+                ElseIf nLastInsertLog > NTSCInt(strMaxRiga) And NTSCInt(strMaxRiga) > 0 Then
+                    nLastInsertLog = NTSCInt(strMaxRiga)
+                End If
                 LogWrite("Esecuzione controllo [" & Format(nCheck, "00000") & "] terminata con i " & nLastInsertLog & " messaggi sopra indicati.", False)
             End If
 

@@ -41,7 +41,7 @@ Public Class LanciaControlloRulesTests
         AggiungiControllo(9002, "SELECT ar_codart FROM artico WHERE ar_codart = 'X'", "6", "0")
         Assert.True(oCleCkdb.LanciaControllo(9001, False))
         Assert.True(oCleCkdb.LanciaControllo(9002, False))
-        Assert.Equal({INTESTAZIONE, "valore |0|", "Esecuzione controllo [09001] terminata con i 0 messaggi sopra indicati.", SEPARATORE,
+        Assert.Equal({INTESTAZIONE, "valore |0|", "Esecuzione controllo [09001] terminata con i 1 messaggi sopra indicati.", SEPARATORE,
                       "Esecuzione controllo [09002]: Prova", "Esecuzione controllo [09002] terminata con successo.", SEPARATORE}, Log())
     End Sub
 
@@ -52,8 +52,8 @@ Public Class LanciaControlloRulesTests
         AggiungiControllo(9002, "SELECT 1 UNION ALL SELECT 2 UNION ALL SELECT 3", "11", "0", "2")
         oCleCkdb.LanciaControllo(9001, False)
         oCleCkdb.LanciaControllo(9002, False)
-        Assert.Equal({INTESTAZIONE, "valore 1", "valore 2", "Esecuzione controllo [09001] terminata con i 3 messaggi sopra indicati.", SEPARATORE,
-                      "Esecuzione controllo [09002]: Prova", "valore 1", "valore 2", "Esecuzione controllo [09002] terminata con i 3 messaggi sopra indicati.", SEPARATORE}, Log())
+        Assert.Equal({INTESTAZIONE, "valore 1", "valore 2", "Esecuzione controllo [09001] terminata con i 2 messaggi sopra indicati.", SEPARATORE,
+                      "Esecuzione controllo [09002]: Prova", "valore 1", "valore 2", "Esecuzione controllo [09002] terminata con i 2 messaggi sopra indicati.", SEPARATORE}, Log())
     End Sub
 
     <Fact>
@@ -91,7 +91,7 @@ Public Class LanciaControlloRulesTests
         AggiungiControllo(9001, "SELECT 1", "12", "1")
         Assert.True(oCleCkdb.LanciaControllo(9001, False))
         Assert.Equal({INTESTAZIONE, "Controllo [09001] tipo di controllo 12 non gestito",
-                      "Esecuzione controllo [09001] terminata con i 0 messaggi sopra indicati.", SEPARATORE}, Log())
+                      "Esecuzione controllo [09001] terminata con i 1 messaggi sopra indicati.", SEPARATORE}, Log())
     End Sub
 
 End Class
