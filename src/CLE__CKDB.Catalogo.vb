@@ -1,6 +1,3 @@
-Imports System.Data.OleDb
-Imports System.Data.SqlClient
-
 Partial Public Class CLE__CKDB
     Inherits CLE__BASN
 

@@ -1,5 +1,4 @@
 Imports SytaVan.CLN__STD
-Imports System.Data.SqlClient
 
 Partial Public Class CLE__CKDB
     Inherits CLE__BASN
@@ -60,7 +59,6 @@ Partial Public Class CLE__CKDB
         Dim strError As String = ""
         Dim dtsQuery As DataSet = Nothing
         Dim strQuery As String
-        Dim i As Integer
         Dim dtrSelect() As DataRow
         Dim strdescr As String
         Dim strGravita As String
@@ -70,7 +68,6 @@ Partial Public Class CLE__CKDB
         Dim strValoretest As String
         Dim strMaxRiga As String
         Dim strMsg As String
-        Dim nMsgLog As Integer
         Dim strQuerySql As String
         Dim strTipoQuery As String
         Dim bErrore As Boolean
@@ -132,9 +129,6 @@ Partial Public Class CLE__CKDB
             End If
 
             'Valutazione della query
-            'è il parametro indicato dall'utente che definisce il numero di righe di output
-            'di log
-            Dim nNumRighe As Integer
             'è il risultato della query effettivo
             Dim nNumRec As Integer
             ' nNumRec is always the row count of table "QUERY". The zero branch yields the same
