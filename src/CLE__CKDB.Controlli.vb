@@ -8,7 +8,6 @@ Partial Public Class CLE__CKDB
         Dim bRet As Boolean = False
         Dim oEventArgs As NTSEventArgs = Nothing
         Try
-            bRet = False
             'Verifico se è stato selezionato qualche controllo
             For i As Integer = 0 To dsShared.Tables("TABELLA").Rows.Count - 1
                 If NTSCStr(dsShared.Tables("TABELLA").Rows.Item(i)("xx_seleziona")) = "S" Then
@@ -131,13 +130,7 @@ Partial Public Class CLE__CKDB
             'Valutazione della query
             'è il risultato della query effettivo
             Dim nNumRec As Integer
-            ' nNumRec is always the row count of table "QUERY". The zero branch yields the same
-            ' value.
-            If (dtsQuery.Tables("QUERY").Rows.Count = 0) Then
-                nNumRec = 0
-            Else
-                nNumRec = dtsQuery.Tables("QUERY").Rows.Count
-            End If
+            nNumRec = dtsQuery.Tables("QUERY").Rows.Count
 
 
             'TIPOLOG = 0 = VALORISI
@@ -406,20 +399,17 @@ Partial Public Class CLE__CKDB
     '| = separatore
     Public Overridable Function ResolveMsg(ByVal strMsgIn As String, ByVal dtr As DataRow) As String
         Dim strTemp As String
-        Dim strTokenNumber As String
         Dim strTokenValue As String
         Try
             ' Placeholders have the form |n|, where n is the 0-based column index of dtr. For
             ' example, "Art |0| qty |1|" with row ("A1", 5) becomes "Art A1 qty 5".
             strTemp = strMsgIn
-            strTokenNumber = strMsgIn
             For i As Integer = 0 To dtr.Table.Columns.Count - 1
                 strTokenValue = NTSCStr(dtr.Item(i))
                 ' The closing delimiter keeps |1| from matching inside |10|. Indexes at or beyond
                 ' the column count stay in the text unchanged.
-                strTokenNumber = strTokenNumber.Replace("|" & i & "|", strTokenValue)
+                strTemp = strTemp.Replace("|" & i & "|", strTokenValue)
             Next
-            strTemp = strTokenNumber
         Catch ex As Exception
             ' On any failure the unresolved message is returned rather than an exception.
             strTemp = strMsgIn
@@ -479,7 +469,6 @@ Partial Public Class CLE__CKDB
             ' The GRIAGG event carries "table§column" to identify the updated cell.
             ThrowRemoteEvent(New NTSEventArgs("GRIAGG", e.Column.Table.TableName & "§" & e.Column.ColumnName))
 
-            e.Row.EndEdit()
             e.Row.EndEdit()
 
             ' The after-update hook is looked up the same way as in BeforeColUpdate and runs after
