@@ -53,7 +53,7 @@ Partial Public Class CLE__CKDB
         End Try
     End Function
 
-    'Lancia solo il controllo bumero nCheck
+    'Lancia solo il controllo numero nCheck
     Public Overridable Function LanciaControllo(ByVal nCheck As Integer, ByVal bckMostraQuery As Boolean) As Boolean
         Dim strError As String = ""
         Dim dtsQuery As DataSet = Nothing

@@ -8,7 +8,7 @@ Partial Public Class CLE__CKDB
 
     Public oCldCkdb As CLD__CKDB
     Public dsShared As DataSet
-    Public bHasChanges As Boolean = False 'serve per sapere se un dataset č stato modificato o meno (Devo aggiornarlo oppure no)
+    Public bHasChanges As Boolean = False 'serve per sapere se un dataset è stato modificato o meno (Devo aggiornarlo oppure no)
     ''' <summary>
     ''' 2^30 - 1 sets the 30 low bits (1073741823), so every flag in Moduli and ModuliExt is on by
     ''' default. The Sup and Ptn sets start with no flags.
@@ -88,7 +88,7 @@ Partial Public Class CLE__CKDB
             ' column events.
             CaricaDataset(ds)
             Me.dsShared = ds
-            'con AddHandler si possono aggiungere pių gestori allo stesso evento...
+            'con AddHandler si possono aggiungere più gestori allo stesso evento...
             AddHandler Me.dsShared.Tables("TABELLA").ColumnChanging, AddressOf BeforeColUpdate
             AddHandler Me.dsShared.Tables("TABELLA").ColumnChanged, AddressOf AfterColUpdate
             ' Cleared last, so a freshly opened dataset counts as unmodified.
